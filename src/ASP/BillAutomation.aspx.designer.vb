@@ -8,6 +8,7 @@ Imports System.Web.UI.WebControls
 Namespace ASP
 Public Class collection_billautomation_aspx
     Inherits Global.Collection_BillAutomation
+    Implements System.Web.SessionState.IRequiresSessionState
 
     Private Shared __initialized As Boolean
     Private Shared __stringResource As Object
@@ -149,7 +150,7 @@ Public Class collection_billautomation_aspx
         cmbCustomer = list
         list.ApplyStyleSheetSkin(Me)
         list.ID = "cmbCustomer"
-        CType(list, IAttributeAccessor).SetAttribute("Style", "width: auto; min-width: 14%;" & vbCrLf & "                            width: 80%;")
+        CType(list, IAttributeAccessor).SetAttribute("Style", "min-width: 14%;" & vbCrLf & "                            width: 80%;")
         list.CssClass = "Mandatory"
         __BuildControlCustomerItems(list.Items)
         Return list

@@ -72,7 +72,7 @@
                         <b>Customer:</b>
                     </td>
                     <td class="SearchBoxesMiddle">
-                        <asp:DropDownList ID="cmbCustomer" runat="server" Style="width: auto; min-width: 14%;
+                        <asp:DropDownList ID="cmbCustomer" runat="server" Style="min-width: 14%;
                             width: 80%;" CssClass="Mandatory">
                             <asp:ListItem Value="" Text="--Select--"></asp:ListItem>
                         </asp:DropDownList>
