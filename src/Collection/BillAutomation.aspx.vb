@@ -155,6 +155,7 @@ Partial Class Collection_BillAutomation
                     SbQuery.AppendLine("</ul>")
                     iRow = iRow + 1
                 Next
+                divSheets.InnerHtml = SbQuery.ToString()
 
             End If
 
@@ -452,9 +453,9 @@ Partial Class Collection_BillAutomation
         Dim strdispute As String
         Dim strDiscount As String
         Dim strPending As String
-        strDiscount = ""
-        strdispute = ""
-        strPending = ""
+        strDiscount = "0"
+        strdispute = "0"
+        strPending = "0"
 
         oCollectionBLL = New CollectionBLL
         dtAutoTemplate = New DataTable
@@ -502,7 +503,7 @@ Partial Class Collection_BillAutomation
                         Dim billnoforcollection As String = ""
                         Dim claimno As String = ""
                         Dim modules As String = ""
-                        Dim moduleslno As String = """"
+                        Dim moduleslno As String = ""
                         For index1 As Integer = 0 To dtAutoTemplate.Rows.Count - 1
 
                             For index2 As Integer = 0 To grvExcelData.HeaderRow.Cells.Count - 1
