@@ -8,7 +8,7 @@ root=$PWD
 
 install() {
     local need="" p
-    for p in mono-complete mono-fastcgi-server4 nginx mariadb-server; do
+    for p in mono-complete mono-fastcgi-server4 nginx mariadb-server curl; do
         dpkg -s "$p" >/dev/null 2>&1 || need="$need $p"
     done
     if [ -n "$need" ]; then
