@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
-# bash run.sh start: installs what is missing, builds, and starts the site (MariaDB with the schema
-#                    and sample data, Mono's FastCGI server, nginx) at http://127.0.0.1:8080
+# bash run.sh start: installs what is missing (Debian's packages; jQuery and jQuery UI with npm), builds,
+#                    and starts the site (MariaDB with the schema and sample data, Mono's FastCGI server,
+#                    nginx) at http://127.0.0.1:8080
 # bash run.sh test:  the same, then runs the tests against it
 set -euo pipefail
 cd "$(dirname "$0")"
@@ -15,6 +16,7 @@ install() {
         apt-get update
         DEBIAN_FRONTEND=noninteractive apt-get install -y --no-install-recommends $need
     fi
+    npm ci --no-audit --no-fund
 }
 
 start() {
@@ -24,14 +26,14 @@ start() {
               CREATE USER IF NOT EXISTS cas@localhost IDENTIFIED BY 'cas'; GRANT ALL ON cas.* TO cas@localhost;"
     mysql cas < db/schema.sql
     mysql cas < db/sample.sql
-    pkill -f fastcgi-mono-server4 || true
+    while pkill -f fastcgi-mono-server4; do sleep 1; done
     nginx -p "$root/" -c conf/nginx.conf -s stop 2>/dev/null || true
     MONO_IOMAP=all setsid fastcgi-mono-server4 /applications=/:"$root/src/" /socket=tcp:127.0.0.1:9000 \
         > /tmp/billautomation-fastcgi.log 2>&1 < /dev/null &
     nginx -p "$root/" -c conf/nginx.conf
     local page=http://127.0.0.1:8080/Collection/BillAutomation.aspx
     for _ in $(seq 60); do
-        curl -s -o /dev/null "$page" && break
+        curl -sf -o /dev/null "$page" && break
         sleep 1
     done
     echo "Bill Automation: $page"

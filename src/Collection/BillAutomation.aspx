@@ -8,8 +8,9 @@
     <link href="../css/EMRStyle.css" rel="stylesheet" type="text/css" />
     <link href="../jqueryui/css/cupertino/jquery-ui-1.10.0.custom.css" rel="stylesheet" />
     <link href="../css/EMRPatientRecord.css" rel="stylesheet" type="text/css" />
-
-
+    <script src="../jqueryui/js/jquery-1.12.4.min.js" type="text/javascript"></script>
+    <script src="../jqueryui/js/jquery-ui-1.10.5.js" type="text/javascript"></script>
+    <script src="../js/Common.js" type="text/javascript"></script>
     <link href="../CSS/jquery-DT-pagination.css" rel="stylesheet" type="text/css" />
 
     
@@ -47,8 +48,44 @@
 
     </style>
     <script type="text/javascript">
-      
-
+        var sMhCode;
+        function PostJson(method, data, done) {
+            $.ajax({ type: 'POST', url: 'BillAutomation.aspx/' + method, data: JSON.stringify(data), contentType: 'application/json',
+                success: function (r) { done(r.d); } });
+        }
+        // The counter dialog, when the session holds no counter
+        function SelectCounter(sHospital) {
+            sMhCode = sHospital;
+            PostJson('SelectCounter', { sMhCode: sHospital }, function (html) {
+                $('<div id="divCounter">').html(html).dialog({ title: 'Select Counter', modal: true, buttons: { OK: SetCounter } });
+            });
+        }
+        function SetCounter() {
+            var counter = $('#ddlCounter option:selected');
+            PostJson('SetSessionValues', { CCodetext: counter.text(), CCode: counter.val(), HCode: $('#ddlclinic').val() || sMhCode }, function () {
+                $('#hdnCounterCode').val(counter.val());
+                $('#divCounter').dialog('close');
+            });
+        }
+        $(document).on('change', '#ddlclinic', function () {
+            PostJson('SelectCounter', { sMhCode: this.value }, function (html) {
+                $('#ddlCounter').html($('<div>').html(html).find('#ddlCounter').html());
+            });
+        });
+        $(document).on('click', '#btnDialogClose', function () { $('#divCounter').dialog('close'); });
+        // A sheet tab loads its sheet through BtnShow and stays marked
+        function MarkSheet(sheet) {
+            $('#divSheets li').removeClass('SelectedSheet').filter('[data-Name="' + sheet + '"]').addClass('SelectedSheet');
+        }
+        $(document).on('click', '#divSheets li', function () {
+            MarkSheet($(this).attr('data-Name'));
+            $('#hdnSheetName').val('[' + $(this).attr('data-Name') + ']');
+            $('#BtnShow').click();
+        });
+        $(function () { Sys.WebForms.PageRequestManager.getInstance().add_endRequest(function () { MarkSheet($('#hdnSheetName').val().slice(1, -1)); }); });
+        function setHeightWithData() {
+            $('#divData').height($(window).height() - $('#divData').offset().top - $('#divFooterTools').outerHeight());
+        }
     </script>
 </head>
 <body>
