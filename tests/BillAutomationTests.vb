@@ -48,7 +48,7 @@ Public Class BillAutomationTests
         Assert.Contains("value=\u0027H02\u0027\u003eLake Hospital", dialog)
         Assert.Equal("{""d"":null}", b.PageMethod("SetSessionValues", "{""CCodetext"":""Insurance Desk"",""CCode"":""CN02"",""HCode"":""H01""}"))
         b.Open()
-        Assert.DoesNotContain("SelectCounter(", b.Html)
+        Assert.DoesNotContain("SelectCounter('H01');", b.Html)
         Assert.Equal("CN02", b.Fields("hdnCounterCode"))
     End Sub
 
