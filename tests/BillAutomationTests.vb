@@ -70,6 +70,12 @@ Public Class BillAutomationTests
     <Fact>
     Sub ShowAnotherSheet()
         Dim b As Browser = Imported()
+        Dim uploaded As String = b.Fields("hdnpath")
+        Dim elsewhere As String = Path.Combine(Path.GetTempPath(), "elsewhere.xlsx")
+        IO.File.Copy(Xlsx, elsewhere, True)
+        b.Fields("hdnpath") = elsewhere
+        Assert.DoesNotContain("<td>X3</td>", b.ShowSheet("[Other$]"))
+        b.Fields("hdnpath") = uploaded
         Dim delta As String = b.ShowSheet("[Other$]")
         Assert.Contains(">CODE</th><th scope=""col"">NOTE</th>", delta)
         Assert.Contains("<td>X3</td><td>gamma</td>", delta)
@@ -84,7 +90,11 @@ Public Class BillAutomationTests
         Assert.Contains("ShowSuccess();", b.Html)
         Assert.Equal(before + 1, Receipts())
         Dim receipt As String = "SELECT MAX(CAST(RC_NO AS UNSIGNED)) FROM RECEIPT WHERE RC_MHCODE = 'H01' AND RC_CUCODE = 'C001'"
-        Assert.Equal("2 4000.00 B1001,B1002 2", "" & Browser.Query("SELECT CONCAT(COUNT(*), ' ', SUM(RD_NETAMT), ' ', GROUP_CONCAT(RD_BILLNO ORDER BY RD_BILLNO), ' ', SUM(RD_BILLSLNO = '')) FROM RECEIPT_DETAIL WHERE RD_MHCODE = 'H01' AND RD_RCNO = (" & receipt & ")"))
+        Dim details As String = "SELECT CONCAT(COUNT(*), ' ', SUM(RD_NETAMT), ' ', GROUP_CONCAT(RD_BILLNO ORDER BY RD_BILLNO), ' ', SUM(RD_BILLSLNO = '')) FROM RECEIPT_DETAIL WHERE RD_MHCODE = 'H01' AND RD_RCNO = (" & receipt & ")"
+        Assert.Equal("2 4000.00 B1001,B1002 2", "" & Browser.Query(details))
+        b.ShowSheet("[Many$]")
+        Assert.Contains("ShowSuccess();", b.Submit(Nothing, "cmbCustomer", "C001", "__EVENTTARGET", "btSave"))
+        Assert.StartsWith("101 1010.00 B6001,", "" & Browser.Query(details))
     End Sub
 
     <Fact>

@@ -20,7 +20,7 @@ Partial Class Collection_BillAutomation
     Dim strFileType As String
     Dim Filename As String
     Protected Sub BtnShow_ServerClick(sender As Object, e As EventArgs) Handles BtnShow.ServerClick
-        Loaddata(hdnpath.Value, hdnFileType.Value)
+        Loaddata(Server.MapPath(".") + "\..\Documents\Temp\" & Path.GetFileName(hdnpath.Value), hdnFileType.Value)
 
     End Sub
 
@@ -40,7 +40,7 @@ Partial Class Collection_BillAutomation
                 For iRow = 0 To dtData.Columns.Count - 1
                     dtData.Columns(iRow).ColumnName = dtData.Columns(iRow).ColumnName.ToUpper().Trim()
                 Next
-                dtData1 = dtData.AsEnumerable().Take(100).CopyToDataTable()
+                dtData1 = dtData.AsEnumerable().CopyToDataTable()
                 grvExcelData.DataSource = dtData1
                 grvExcelData.DataBind()
                 RunScript("setHeightWithData();", True)
@@ -558,7 +558,7 @@ Partial Class Collection_BillAutomation
                                             Exit Sub
                                         End If
                                     End If
-                                    If orderNo = 0 Then
+                                    If orderNo = 0 And BillNo <> "" Then
                                         orderNo = oInsuranceBLL.receiptorder(BillNo)
                                     End If
 
@@ -572,7 +572,7 @@ Partial Class Collection_BillAutomation
                             If j <> 0 Then orderNo = orderNo + 1
                             objRecepdto.Order = orderNo
                             dBillAmt = Val(billAmount) + Val(Disc) + Val(RejAmt) + Val(Pendingamount)
-                            If Val(billAmount) >= Val(dBillAmt) Then
+                            If Val(billAmount) <= Val(dBillAmt) Then
                                 dtotal = dtotal + Val(billAmount)
 
 
@@ -667,6 +667,7 @@ Partial Class Collection_BillAutomation
                 End If
             Catch ex As Exception
                 Ogen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
+                RunScript("ShowError('Warning','Error occured cannot save')")
             End Try
         End If
 
