@@ -203,7 +203,7 @@ Partial Class Collection_BillAutomation
 
         Dim amount As Double = 0
 
-        Dim i, fromUploadi As Integer
+        Dim i, iFormat As Integer
 
 
 
@@ -221,7 +221,7 @@ Partial Class Collection_BillAutomation
         oCollectionDTO = New CollectionDTO
         Dim BillEmptyCount As Integer = 0
 
-        fromUploadi = 3
+        iFormat = 3
 
         oCollectionBLL = New CollectionBLL
         dtAutoTemplate = New DataTable
@@ -336,24 +336,24 @@ Partial Class Collection_BillAutomation
                             objRecepdto.IPNo = "" 'Not there in excel
                             objRecepdto.Modules = ""
                             objRecepdto.MultiHospitalCode = Session("HoCode")
-                            objRecepdto.NetAmount = Format(Val(billAmount.Trim), fromUploadi)
-                            objRecepdto.TDSAmount = Format(CDec(Val(Tds.Trim())), fromUploadi)
-                            objRecepdto.TDSPerc = Format(CDec(Val(0)), fromUploadi)
+                            objRecepdto.NetAmount = Format(Val(billAmount.Trim), iFormat)
+                            objRecepdto.TDSAmount = Format(CDec(Val(Tds.Trim())), iFormat)
+                            objRecepdto.TDSPerc = Format(CDec(Val(0)), iFormat)
                             objRecepdto.PatientName = PatName
                             objRecepdto.PatientNo = ptNo
                             objRecepdto.ReciepNo = ""
                             objRecepdto.Oucode = ""
                             objRecepdto.RecieptSlno = ""
                             If Pendingamount.Trim.Length <> 0 Then
-                                objRecepdto.RejectedAmount = Format(Val(Pendingamount), fromUploadi)
+                                objRecepdto.RejectedAmount = Format(Val(Pendingamount), iFormat)
 
                             Else
                                 objRecepdto.RejectedAmount = 0
                             End If
-                            objRecepdto.Discount = Format(Val(Disc), fromUploadi)
+                            objRecepdto.Discount = Format(Val(Disc), iFormat)
 
-                            objRecepdto.ExtraAmount = Format(Val(ExtraAmt), fromUploadi)
-                            objRecepdto.WriteOff = Format(Val(RejAmt), fromUploadi)
+                            objRecepdto.ExtraAmount = Format(Val(ExtraAmt), iFormat)
+                            objRecepdto.WriteOff = Format(Val(RejAmt), iFormat)
                             Dim hocode As String
                             hocode = ""
                             hocode = oInsuranceBLL.GetHospitalHOC()
