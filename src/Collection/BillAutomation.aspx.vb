@@ -338,7 +338,7 @@ Partial Class Collection_BillAutomation
                             objRecepdto.MultiHospitalCode = Session("HoCode")
                             objRecepdto.NetAmount = Format(Val(billAmount.Trim), iFormat)
                             objRecepdto.TDSAmount = Format(CDec(Val(Tds.Trim())), iFormat)
-                            objRecepdto.TDSPerc = Format(CDec(Val(0)), iFormat)
+                            objRecepdto.TDSPerc = Format(0, iFormat)
                             objRecepdto.PatientName = PatName
                             objRecepdto.PatientNo = ptNo
                             objRecepdto.ReciepNo = ""
