@@ -101,7 +101,7 @@ Partial Class Collection_BillAutomation
         Dim dtData As New DataTable
         Dim oCollectionBLL As New CollectionBLL
         Dim strSheet As String = ""
-        Dim SbQuery As New StringBuilder()
+        Dim SbSheets As New StringBuilder()
         Dim sRow As New Integer
         Dim strSearchcode As String = ""
         Dim GenFun As New GenFunction
@@ -142,20 +142,20 @@ Partial Class Collection_BillAutomation
             If dtData.Rows.Count > 0 Then
                 strSheet = strSheet & "[" & dtData.Rows(0)("Table_Name") & "]"
                 Dim iRow As Integer = 0
-                SbQuery.AppendLine("<b style='float:left;margin-left:4.7%;margin-top: 9px;'>Select Sheet Name: </b>")
+                SbSheets.AppendLine("<b style='float:left;margin-left:4.7%;margin-top: 9px;'>Select Sheet Name: </b>")
 
                 For Each dr As DataRow In dtData.Rows
-                    SbQuery.AppendLine("<ul>")
+                    SbSheets.AppendLine("<ul>")
 
                     If iRow = 0 Then
-                        SbQuery.AppendLine("<li class='SelectedSheet' data-Name='" & dr("Table_Name") & "'>" & dr("Table_Name").Replace("$", "") & "</li>")
+                        SbSheets.AppendLine("<li class='SelectedSheet' data-Name='" & dr("Table_Name") & "'>" & dr("Table_Name").Replace("$", "") & "</li>")
                     Else
-                        SbQuery.AppendLine("<li data-Name='" & dr("Table_Name") & "'>" & dr("Table_Name").Replace("$", "") & "</li>")
+                        SbSheets.AppendLine("<li data-Name='" & dr("Table_Name") & "'>" & dr("Table_Name").Replace("$", "") & "</li>")
                     End If
-                    SbQuery.AppendLine("</ul>")
+                    SbSheets.AppendLine("</ul>")
                     iRow = iRow + 1
                 Next
-                divSheets.InnerHtml = SbQuery.ToString()
+                divSheets.InnerHtml = SbSheets.ToString()
 
             End If
 
